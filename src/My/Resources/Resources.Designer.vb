@@ -1,0 +1,124 @@
+Option Strict On
+Option Explicit On
+
+Namespace My.Resources
+    
+    <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "4.0.0.0"),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(),  _
+     Global.Microsoft.VisualBasic.HideModuleNameAttribute()>  _
+    Friend Module Resources
+        
+        Private resourceMan As Global.System.Resources.ResourceManager
+        
+        Private resourceCulture As Global.System.Globalization.CultureInfo
+        
+        '<summary>
+        '  返回此类使用的缓存 ResourceManager 对象。
+        '</summary>
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
+            Get
+                If Object.ReferenceEquals(resourceMan, Nothing) Then
+                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("Survey.Resources", GetType(Resources).Assembly)
+                    resourceMan = temp
+                End If
+                Return resourceMan
+            End Get
+        End Property
+        
+        '<summary>
+        '  使用此强类型资源类，为所有资源查找
+        '  重写当前线程的 CurrentUICulture 属性。
+        '</summary>
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend Property Culture() As Global.System.Globalization.CultureInfo
+            Get
+                Return resourceCulture
+            End Get
+            Set
+                resourceCulture = value
+            End Set
+        End Property
+        
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property Aerith() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Aerith", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property Bbrave() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Bbrave", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property Bbrave1() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Bbrave1", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property Bbrave2() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Bbrave2", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property Cloud() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Cloud", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property color() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("color", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property ddht() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("ddht", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        '<summary>
+        '  查找 System.Drawing.Bitmap 类型的本地化资源。
+        '</summary>
+        Friend ReadOnly Property Qxt() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Qxt", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+    End Module
+End Namespace
