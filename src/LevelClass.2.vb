@@ -67,7 +67,7 @@ Partial Public Class LevelClass
             ' until the user saves them. An invalid path throws and lands in the Catch.
             xlWorkBook.SaveAs(strFileOut)
             xlWorkSheet = CType(xlApp.ActiveWorkbook.ActiveSheet, Excel.Worksheet)
-            For iSheetStaInx = 0 To iStaCount
+            For iSheetStaInx = 0 To iStaCount - 1
 
                 ' When the opened file is type 11 and dPreLen is 100000, the four staff readings
                 ' are divided by dPreLen. The results are written back into LvStat, so the stored
@@ -308,7 +308,7 @@ Partial Public Class LevelClass
                 xlWorkSheet.Range("A" & iRowInx & ":B" & (iRowInx + 2)).VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
 
                 '******统计******
-                If iSheetStaInx = iStaCount Then
+                If iSheetStaInx = iStaCount - 1 Then
                     isCollected = True
                 Else
                     If iSheetStaInx < iStaCount Then

@@ -95,7 +95,7 @@ Partial Public Class LevelClass
 			'********************************************************************
 			'初始化单元格
 			'********************************************************************
-			For iStat = 0 To iStDgn
+			For iStat = 0 To iStDgn - 1
 				' The division writes back into LvStat, so the stored readings stay scaled after
 				' this export returns.
 				If m_iOpenFileType = 11 And Me.SDegreeInfo(0).dPreLen = 100000 Then '索佳格式，单位为米。转换为毫米
@@ -401,7 +401,7 @@ Partial Public Class LevelClass
 
 				' A line ends at the last index or where the next record has another line number.
 				' The summary block is then appended.
-				If iStat = iStDgn Then
+				If iStat = iStDgn - 1 Then
 					bIsChangeLine = True
 				ElseIf iStat < iStDgn Then
 					If Me.LvStat(iStat).iLineNum <> Me.LvStat(iStat + 1).iLineNum Then
