@@ -47,19 +47,19 @@ Public Partial Class DiniObsInfor
         ''如果未填写天气或者成像
         If comboBoxWeather.Text.Trim().Length <= 0 Or comboBoxImage.Text.Trim().Length <= 0 Then
             MessageBox.Show("必须填写 <天气、成像> 等2项！")
-            BtnOK.DialogResult = DialogResult.Cancel
+            Me.DialogResult = DialogResult.Cancel
         ''填写风力信息后必须填写风向
         ElseIf comboBoxWind.Text.Trim().Length > 0 And comboBoxWindDir.Text.Trim().Length <= 0 Then
             MessageBox.Show("填写 <风力> 项后必须填写 <风向>！")
-            BtnOK.DialogResult = DialogResult.Cancel
+            Me.DialogResult = DialogResult.Cancel
         ''人员信息要求观测、记录、检查三方面必须同时填写
         ElseIf comboBoxPerObs.Text.Trim().Length <= 0 Or comboBoxPerRcd.Text.Trim().Length <= 0 Or comboBoxPerChk.Text.Trim().Length <= 0 Then
             MessageBox.Show("必须填写 <观测者、记录者、检查者> 等3项！")
-            BtnOK.DialogResult = DialogResult.Cancel
+            Me.DialogResult = DialogResult.Cancel
         ''填写设备信息要求必须同时填写:仪器类型、前尺编号、后尺编号、仪器等级
         ElseIf textEqpType.Text.Trim().Length <= 0 Or textRuleFNum.Text.Trim().Length <= 0 Or textRuleBNum.Text.Trim().Length <= 0 Or comboBoxEqpDeg.Text.Trim().Length <= 0 Then
             MessageBox.Show("必须填写 <仪器类型、前后尺编号、仪器等级> 等4项！")
-            BtnOK.DialogResult = DialogResult.Cancel
+            Me.DialogResult = DialogResult.Cancel
 
         Else
 

@@ -86,4 +86,16 @@ Public Class RecordBookTests
             SurveyNet.m_iOpenFileType = 0
         End Try
     End Sub
+
+    <Theory>
+    <InlineData("comboBoxWeather")>
+    <InlineData("comboBoxWindDir")>
+    <InlineData("comboBoxPerChk")>
+    <InlineData("textEqpType")>
+    Public Sub ADialogWithARequiredFieldEmptyWritesNoWorkbook(ByVal field As String)
+        Dim workbook = NewWorkbookPath()
+        Dim closed = Run(Sub() TwoLines().ExportExcelRcdFileZH(workbook), Sub(dialog) dialog.Controls.Find(field, True)(0).Text = "")
+        Assert.Single(closed)
+        Assert.False(File.Exists(workbook))
+    End Sub
 End Class
