@@ -60,7 +60,7 @@ Public Class Range
             Return Sheet.GetRange(Row1 + RowIndex - 1, Col1 + ColumnIndex - 1, Row1 + RowIndex - 1, Col1 + ColumnIndex - 1)
         End Get
         Set(ByVal value As Object)
-            Sheet.GetRange(Row1 + RowIndex - 1, Col1 + ColumnIndex - 1, Row1 + RowIndex - 1, Col1 + ColumnIndex - 1).Value = value
+            DirectCast(Me(RowIndex, ColumnIndex), Range).Value = value
         End Set
     End Property
 
