@@ -454,7 +454,7 @@ Partial Public Class LevelClass
 					objexcelBookSheet.Cells(iEndY + 2, 4) = "km"
 
 					objexcelBookSheet.Cells(iEndY + 2, 5) = "累计高差"
-					objexcelBookSheet.Cells(iEndY + 2, 6) = (Me.LvStat(iStat).dHighFk - Me.LvStat(0).dHighBk)
+					objexcelBookSheet.Cells(iEndY + 2, 6) = (Me.LvStat(iStat).dHighFk - Me.LvStat(iStCnt).dHighBk)
 					objexcelBookSheet.Cells(iEndY + 2, 7) = "m"
 
 					' Segment length is fore total plus back total, in km.

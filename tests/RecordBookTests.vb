@@ -69,6 +69,9 @@ Public Class RecordBookTests
 
         Dim line2 = ReadSheet(workbook, "2 BM2至BM3")
         Assert.Equal({-0.19221, -0.02226}, {line2.Cells(9, 8).Value, line2.Cells(12, 8).Value})
+        ' 累计高差 runs from this line's start point BM2 to BM3, not from the first line's BM1.
+        Assert.Equal("累计高差", line2.Cells(16, 5).Value)
+        Assert.Equal(50.2818 - 50.49629, CDbl(line2.Cells(16, 6).Value), 9)
     End Sub
 
     <Fact>
