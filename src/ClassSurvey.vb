@@ -132,10 +132,14 @@ Public Class ClassSurvey
         ' Seconds are rounded to two decimals and padded to two integer digits, e.g. 30.5041667
         ' gives 30°30’15".
         m = Math.Round((Fen - Fen1) * 60, 2)
+        ' Seconds that round up to 60 carry into the minutes, and minutes into the degrees.
+        If m >= 60 Then m = m - 60 : Fen1 = Fen1 + 1
+        If Fen1 >= 60 Then Fen1 = 0 : Du = Du + If(angle3 < 0, -1, 1)
         If m < 10 And m >= 1 Then
             angle2 = "0" & Trim(Str(m)) & """"
         ElseIf m < 1 Then
-            angle2 = "00" & Trim(Str(m)) & """"
+            ' Str writes 0 as "0" and 0.5 as ".5".
+            angle2 = "00" & Trim(Str(m)).TrimStart("0"c) & """"
         Else
             angle2 = Trim(Str(m)) & """"
         End If
@@ -144,6 +148,8 @@ Public Class ClassSurvey
         Else
             angle2 = Trim(Str(Du)) & "°" & Trim(Str(Fen1)) & "’" & angle2
         End If
+        ' Under one degree the degrees are 0, which carries no sign.
+        If angle3 < 0 And Du = 0 Then angle2 = "-" & angle2
 
 
     End Function
@@ -158,15 +164,18 @@ Public Class ClassSurvey
         strdu = Left(ang3, ang3.IndexOf("°"))
         strfen = ang3.Substring(ang3.IndexOf("°") + 1, 2)
         strmiao = ang3.Substring(ang3.IndexOf("°") + 4, Len(ang3) - ((ang3.IndexOf("’")) + 2))
+        ' A negative angle's minutes and seconds take the sign of its degrees.
+        Dim sign As Integer = If(strdu.StartsWith("-"), -1, 1)
 
-        Return (CDbl(strdu) + CDbl(strfen) / 60 + CDbl(strmiao) / 3600)
+        Return (CDbl(strdu) + sign * (CDbl(strfen) / 60 + CDbl(strmiao) / 3600))
     End Function
 
     '   将DMS化为Deg
     Public Function DMSToDeg(ByVal x As Double) As Double
-        ' Example: 30.3015 gives 30 + 30/60 + 15/3600 = 30.504167.
-        DMSToDeg = Int(x) + Int((x - Int(x)) * 100) / 60 + ((x - Int(x)) * 100 - _
-               Int((x - Int(x)) * 100)) * 100 / 3600
+        ' Example: 30.3015 gives 30 + 30/60 + 15/3600 = 30.504167. As in Dsec, the 0.000005
+        ' keeps minutes such as 28.999999 from float error counting as 28.
+        DMSToDeg = Int(x) + Int((x - Int(x)) * 100 + 0.000005) / 60 + ((x - Int(x)) * 100 - _
+               Int((x - Int(x)) * 100 + 0.000005)) * 100 / 3600
     End Function
 
 
@@ -241,7 +250,7 @@ Public Class ClassSurvey
     End Function
 
     Public Function abc(ByVal x As Double) As Double
-        Dim ff As Single
+        Dim ff As Decimal
         Dim m As Long
         Dim d As Integer
         Dim s As String
@@ -253,9 +262,9 @@ Public Class ClassSurvey
         m = Int(ff)
         s = Str(x)
         as1 = Trim(s)
-        s1 = InStr(as1, ".")
+        s1 = InStr(as1 & ".", ".")
         ' The fifth decimal digit, read from the text, decides rounding at four places, half to
-        ' even. If there is no fifth digit, the value is truncated.
+        ' even. If there is no fifth digit, as in a whole number, the value is truncated.
         as2 = Mid(as1, s1 + 5, 1)
         d = Val(as2)
         If d > 5 Then

@@ -97,8 +97,8 @@ Module Module1
     Function angle2(ByVal angle3 As Double, Optional ByVal intFillLen As Integer = 2) As String   '角度，秒的位数
         Dim ddo As String, d0 As Integer, sec As Double, sec2 As Double, sec3 As Integer
         If angle3 < 0 Then
-            ' For a negative angle, only the degrees carry the sign. Minutes and seconds come from
-            ' the absolute value.
+            ' For a negative angle, only the degrees carry the sign (a "-" put in front when they
+            ' are 0). Minutes and seconds come from the absolute value.
             d0 = -Int(Math.Abs(angle3))
         Else
             d0 = Int(angle3)
@@ -108,10 +108,14 @@ Module Module1
         sec2 = (sec - sec3) * 60
 
         sec2 = Math.Round(sec2, intFillLen)
+        ' Seconds that round up to 60 carry into the minutes, and minutes into the degrees.
+        If sec2 >= 60 Then sec2 = sec2 - 60 : sec3 = sec3 + 1
+        If sec3 >= 60 Then sec3 = 0 : d0 = d0 + If(angle3 < 0, -1, 1)
         If sec2 < 10 And sec2 >= 1 Then
             ddo = "0" & Trim(Str(sec2)) & Chr(34)
         ElseIf sec2 < 1 Then
-            ddo = "00" & Trim(Str(sec2)) & Chr(34)
+            ' Str writes 0 as "0" and 0.5 as ".5".
+            ddo = "00" & Trim(Str(sec2)).TrimStart("0"c) & Chr(34)
             ' With no seconds decimals and under one second, the text is "00" with no second mark.
             If Int(intFillLen) = 0 Then
                 ddo = "00"
@@ -126,6 +130,8 @@ Module Module1
         Else
             angle2 = Trim(Str(d0)) & ChrW(176) & Trim(Str(sec3)) & ChrW(8217) & ddo
         End If
+        ' Under one degree the degrees are 0, which carries no sign.
+        If angle3 < 0 And d0 = 0 Then angle2 = "-" & angle2
     End Function
 
     Function ang1(ByVal ang3 As String) As Double
@@ -138,16 +144,18 @@ Module Module1
         ' second mark. For example, "30°30’45.5"" gives 30, 30 and 45.5.
         sec0 = (ang3.Substring(ang3.IndexOf("°") + 4, Len(ang3) - ang3.IndexOf("’") - 2))
 
-        ' The string parts are converted to numbers implicitly.
-        ang1 = d0 + m0 / 60 + sec0 / 3600
+        ' The string parts are converted to numbers implicitly. A negative angle's minutes and
+        ' seconds take the sign of its degrees.
+        ang1 = d0 + If(d0.StartsWith("-"), -1, 1) * (m0 / 60 + sec0 / 3600)
 
         Return (ang1)
     End Function
 
     '度分秒角到度格式化函数
     Function DMSToDeg(ByVal x As Double) As Double
-        ' This reverses DegToDMS. For example, 30.3045 gives 30 + 30/60 + 45/3600 = 30.5125°.
-        DMSToDeg = Int(x) + Int((x - Int(x)) * 100) / 60 + ((x - Int(x)) * 100 - Int((x - Int(x)) * 100)) * 100 / 3600
+        ' This reverses DegToDMS. For example, 30.3045 gives 30 + 30/60 + 45/3600 = 30.5125°. As in
+        ' Dsec, the small offset keeps a value such as 19.9999999 from losing a whole minute.
+        DMSToDeg = Int(x) + Int((x - Int(x)) * 100 + 0.000005) / 60 + ((x - Int(x)) * 100 - Int((x - Int(x)) * 100 + 0.000005)) * 100 / 3600
     End Function
 
     '四舍六入函数
@@ -220,15 +228,15 @@ Module Module1
 
     '坐标处理函数
     Function abc(ByVal x As Double) As Double
-        Dim int0 As Single, int1 As Long
+        Dim int0 As Decimal, int1 As Long
         Dim s1, s2, s3 As String, d As Integer, d0 As Long
         int0 = x * 10000
         int1 = Int(int0)
         s1 = Str(x)
         s2 = Trim(s1)
-        d0 = InStr(s2, ".")
+        d0 = InStr(s2 & ".", ".")
         ' This reads the fifth decimal digit from the text form and rounds to four decimals,
-        ' half-to-even.
+        ' half-to-even. A whole number has none.
         s3 = Mid(s2, d0 + 5, 1)
         d = Val(s3)
         If d > 5 Then
@@ -379,7 +387,8 @@ Module Module1
             testnum = strInput & "."
         Else : testnum = strInput
         End If
-        testnum = testnum & StrDup(intFillLen + testnum.IndexOf(".") + 1 - Len(testnum), "0")
+        ' A number with more decimals than intFillLen is left as it is.
+        testnum = testnum & StrDup(Math.Max(0, intFillLen + testnum.IndexOf(".") + 1 - Len(testnum)), "0")
 
         Return testnum
     End Function

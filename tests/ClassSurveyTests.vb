@@ -32,6 +32,8 @@ Public Class ClassSurveyTests
     Public Sub AnglesConvertBetweenDegreesDmsAndSeconds()
         Assert.Equal(30.3045, Survey.DegToDMS(30.5125), 9)
         Assert.Equal(30.5125, Survey.DMSToDeg(30.3045), 9)
+        ' 10.29 is stored a little below itself: the minutes stay 29.
+        Assert.Equal(10 + 29 / 60, Survey.DMSToDeg(10.29), 9)
         Assert.Equal(109845.0, Survey.Dsec(30.3045), 6)
         Assert.Equal(30.3045, Survey.DD_MMSS(109845), 9)
         Assert.Equal(30.5125, Survey.FDEG(30.3045), 9)
@@ -47,6 +49,7 @@ Public Class ClassSurveyTests
         Assert.Equal("30°05’09""", Survey.angle2(30 + 5 / 60 + 9 / 3600))
         Assert.Equal("-30°30’45""", Survey.angle2(-30.5125))
         Assert.Equal(30 + 30 / 60 + 45.5 / 3600, Survey.ang1("30°30’45.5"""), 9)
+        Assert.Equal(-30.5125, Survey.ang1("-30°30’45"""), 9)
     End Sub
 
     <Fact>
@@ -59,6 +62,8 @@ Public Class ClassSurveyTests
         Assert.Equal(1.2344, Survey.abc(1.23445))
         Assert.Equal(1.2346, Survey.abc(1.23456))
         Assert.Equal(1.2345, Survey.abc(1.23454))
+        ' A coordinate keeps all its digits.
+        Assert.Equal(3512345.1235, Survey.abc(3512345.12346))
     End Sub
 
     <Fact>
