@@ -41,8 +41,11 @@ Partial Public Class LevelClass
         Dim iStaCount As Integer = Me.LvStationArr.Count
         ' With no stations, no workbook is created.
         If iStaCount <= 0 Then Exit Sub
-        Dim xlApp As New Excel.Application
+        Dim xlApp As Excel.Application
+        ' The export reads and scales a copy of LvStat; the readings as opened are put back below.
+        Dim lvStatRead() As LevelStation = Me.LvStat
         Try
+            Me.LvStat = Me.LvStat.Clone()
             Dim xlWorkBook As Object
             Dim xlWorkSheet As Excel.Worksheet
             Dim iRowInx As Integer, iSheetStaInx As Integer
@@ -70,8 +73,7 @@ Partial Public Class LevelClass
             For iSheetStaInx = 0 To iStaCount - 1
 
                 ' When the opened file is type 11 and dPreLen is 100000, the four staff readings
-                ' are divided by dPreLen. The results are written back into LvStat, so the stored
-                ' readings stay scaled after the export returns.
+                ' are divided by dPreLen, in the export's copy of LvStat.
                 If SurveyNet.m_iOpenFileType = 11 And Me.SDegreeInfo(0).dPreLen = 100000 Then
                     Me.LvStat(iSheetStaInx).dBack1 = Me.LvStat(iSheetStaInx).dBack1 / Me.SDegreeInfo(0).dPreLen
                     Me.LvStat(iSheetStaInx).dBack2 = Me.LvStat(iSheetStaInx).dBack2 / Me.SDegreeInfo(0).dPreLen
@@ -214,9 +216,10 @@ Partial Public Class LevelClass
                 dSumBack += dLevelDist
 
                 ' Only when the end point name lacks "TP" is the running sum written to the remark
-                ' column and reset. Consecutive "TP" points keep accumulating.
+                ' column and reset. Consecutive "TP" points keep accumulating. It goes in the first
+                ' row, which the merged remark cell below keeps, and shows at its bottom.
                 If Me.LvStat(iSheetStaInx).strEndName.IndexOf("TP") < 0 Then
-                    xlWorkSheet.Cells(iRowInx + 2, 9) = dSumBack.ToString("F5")
+                    xlWorkSheet.Cells(iRowInx, 9) = dSumBack.ToString("F5")
                     dSumBack = 0
                 End If
 
@@ -330,10 +333,10 @@ Partial Public Class LevelClass
                     ' after its difference row. Example: with four stations the last block is rows
                     ' 18 to 20, so the summary begins at row 21.
                     iRowInx = (iSheetStaInx - iLineStaInx) * 3 + 9 + 3  '到最后一页
-                    ' Excel rejects sheet names longer than 31 characters, names containing : \ /
-                    ' ? * [ ], and names already used in the workbook. Such a name throws here and
+                    ' Excel rejects sheet names longer than 31 characters, so the name is cut to 31.
+                    ' Names containing : \ / ? * [ ], or already used in the workbook, throw here and
                     ' the Catch ends the whole export.
-                    xlWorkSheet.Name = iLastLineNo & " " & Me.LvStat(iLineStaInx).strStName & "至" & Me.LvStat(iSheetStaInx).strEndName
+                    xlWorkSheet.Name = Left(iLastLineNo & " " & Me.LvStat(iLineStaInx).strStName & "至" & Me.LvStat(iSheetStaInx).strEndName, 31)
                     dSectionSum = dTestSum - dTestHSum
 
                     ' Column C in the first two summary rows is set to text before the point names
@@ -405,6 +408,7 @@ Partial Public Class LevelClass
             error_string = error_string & ex.Source
             MessageBox.Show(error_string, "Error")
         End Try
+        Me.LvStat = lvStatRead
     End Sub
 #End Region
 

@@ -55,7 +55,7 @@ Partial Public Class LevelClass
 			Exit Sub
 		End If
 
-		Dim ObjExcel As New Microsoft.Office.Interop.Excel.Application
+		Dim ObjExcel As Microsoft.Office.Interop.Excel.Application
 		Dim objexcelBook As Object '工作簿 
 		Dim objexcelBookSheet As Worksheet '工作表
 
@@ -69,7 +69,10 @@ Partial Public Class LevelClass
 
 		'******************************************
 		'******************************************
+		' The export reads and scales a copy of LvStat; the readings as opened are put back below.
+		Dim lvStatRead() As LevelStation = Me.LvStat
 		Try
+			Me.LvStat = Me.LvStat.Clone()
 			iCntSt = 0
 			iStCnt = 0
 
@@ -96,8 +99,8 @@ Partial Public Class LevelClass
 			'初始化单元格
 			'********************************************************************
 			For iStat = 0 To iStDgn - 1
-				' The division writes back into LvStat, so the stored readings stay scaled after
-				' this export returns.
+				' The division goes to the export's copy of LvStat; the stored readings are left as
+				' they were opened.
 				If m_iOpenFileType = 11 And Me.SDegreeInfo(0).dPreLen = 100000 Then '索佳格式，单位为米。转换为毫米
 					Me.LvStat(iStat).dBack1 = Me.LvStat(iStat).dBack1 / Me.SDegreeInfo(0).dPreLen
 					Me.LvStat(iStat).dBack2 = Me.LvStat(iStat).dBack2 / Me.SDegreeInfo(0).dPreLen
@@ -412,9 +415,9 @@ Partial Public Class LevelClass
 				If bIsChangeLine Then
 					' The summary starts one row below the last row written.
 					iEndY = iEndY + 1
-					' Excel rejects sheet names over 31 characters or duplicated in the workbook.
-					' That throws here and ends the export in the Catch.
-					objexcelBookSheet.Name = iCntSt & " " & Me.LvStat(iStCnt).strStName & "至" & Me.LvStat(iStat).strEndName
+					' Excel rejects sheet names over 31 characters, so the name is cut to 31. One
+					' already used in the workbook throws here and ends the export in the Catch.
+					objexcelBookSheet.Name = Left(iCntSt & " " & Me.LvStat(iStCnt).strStName & "至" & Me.LvStat(iStat).strEndName, 31)
 
 					dDist = dDistL - dKmCnt '测段长度
 					objexcelBookSheet.Cells(2, 2) = Me.LvStat(iStCnt).strStName '测段起点
@@ -527,6 +530,7 @@ Partial Public Class LevelClass
 
 			MessageBox.Show(sTmp, "Error")
 		End Try
+		Me.LvStat = lvStatRead
 	End Sub
 #End Region
 End Class

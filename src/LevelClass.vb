@@ -147,8 +147,8 @@ Partial Public Class LevelClass
                         qsw1 = 10 ^ qsw1
                         oSheet.Cells(raw1, 13) = page * 14 + raw
                         oSheet.Cells(raw1, 19) = WFSZstruct(page * 14 - 1 + raw).hsign
-                        oSheet.Cells(raw1, 20) = (WFSZstruct(page * 14 - 1 + raw).hhei / shw1).ToString("F5")
-                        oSheet.Cells(raw1, 21) = (WFSZstruct(page * 14 - 1 + raw).hhong / shw1).ToString("F5")
+                        If WFSZstruct(page * 14 - 1 + raw).hhei > 0 Then oSheet.Cells(raw1, 20) = (WFSZstruct(page * 14 - 1 + raw).hhei / shw1).ToString("F5")
+                        If WFSZstruct(page * 14 - 1 + raw).hhong > 0 Then oSheet.Cells(raw1, 21) = (WFSZstruct(page * 14 - 1 + raw).hhong / shw1).ToString("F5")
 
                         oSheet.Cells(raw1, 22) = "=(T" & CStr(raw1) & "+" & CStr(cshu1 / shw1) & "-U" & CStr(raw1) & ")*" & CStr(shw1)
                         If Abs(oSheet.Cells(raw1, 22).value / 100) > LevelSetStru.JFCha Then oSheet.Range("V" & CStr(raw1)).Font.ColorIndex = 3

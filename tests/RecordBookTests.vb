@@ -36,9 +36,10 @@ Public Class RecordBookTests
         Assert.Equal({1.0, 2.0, 3.0}, {line1.Cells(9, 1).Value, line1.Cells(12, 1).Value, line1.Cells(15, 1).Value})
         Assert.Equal(1.42318, line1.Cells(9, 5).Value)
         Assert.Equal({0.21265, -0.21407, 0.28366}, {line1.Cells(10, 8).Value, line1.Cells(13, 8).Value, line1.Cells(16, 8).Value})
-        ' The remark sum runs over TP1 and is written and reset at Z1 and at BM2.
-        Assert.Null(line1.Cells(11, 9).Value)
-        Assert.Equal({-0.00142, 0.28366}, {line1.Cells(14, 9).Value, line1.Cells(17, 9).Value})
+        ' The remark sum runs over TP1 and is written and reset at Z1 and at BM2, in the station's
+        ' merged remark cell.
+        Assert.Null(line1.Cells(9, 9).Value)
+        Assert.Equal({-0.00142, 0.28366}, {line1.Cells(12, 9).Value, line1.Cells(15, 9).Value})
         ' Running sight-distance difference: 1 m a station.
         Assert.Equal(3.0, CDbl(line1.Cells(17, 4).Value), 9)
         Assert.Equal(New Object() {"BM1", "BM2"}, {line1.Cells(18, 3).Value, line1.Cells(19, 3).Value})
@@ -46,7 +47,7 @@ Public Class RecordBookTests
                      {line1.Cells(19, 6).Value, line1.Cells(20, 3).Value, line1.Cells(20, 6).Value, line1.Cells(21, 3).Value, line1.Cells(21, 6).Value})
 
         Dim line2 = ReadSheet(workbook, "2 BM2至BM3")
-        Assert.Equal({-0.19221, -0.02226, -0.21447}, {line2.Cells(10, 8).Value, line2.Cells(13, 8).Value, line2.Cells(14, 9).Value})
+        Assert.Equal({-0.19221, -0.02226, -0.21447}, {line2.Cells(10, 8).Value, line2.Cells(13, 8).Value, line2.Cells(12, 9).Value})
         Assert.Equal(-0.21447, line2.Cells(17, 6).Value)
     End Sub
 
@@ -78,13 +79,15 @@ Public Class RecordBookTests
     Public Sub ReadingsOfAType11FileAreScaledByDPreLen()
         Try
             SurveyNet.m_iOpenFileType = 11
-            Dim book = NewWorkbookPath(), tcms = NewWorkbookPath()
-            Assert.Empty(Run(Sub() TwoLines(100000).ExportExcelRcdFileZH(book)))
-            Assert.Empty(Run(Sub() TwoLines(100000).ExportNewExcelRcdFileZH(tcms)))
+            ' Both exports of one LevelClass: each scales the readings, and leaves them as read.
+            Dim book = NewWorkbookPath(), tcms = NewWorkbookPath(), level = TwoLines(100000)
+            Assert.Empty(Run(Sub() level.ExportExcelRcdFileZH(book)))
+            Assert.Empty(Run(Sub() level.ExportNewExcelRcdFileZH(tcms)))
             Dim sheet = ReadSheet(book, "1 BM1至BM2")
             Assert.Equal({1.42318, 1.21054, 0.21265}, {sheet.Cells(9, 5).Value, sheet.Cells(10, 5).Value, sheet.Cells(10, 8).Value})
             sheet = ReadSheet(tcms, "1 BM1至BM2")
             Assert.Equal({1.42318, 1.21054, 0.21265}, {sheet.Cells(8, 5).Value, sheet.Cells(9, 5).Value, sheet.Cells(9, 8).Value})
+            Assert.Equal(142318.0, level.LvStat(0).dBack1, 6)
         Finally
             SurveyNet.m_iOpenFileType = 0
         End Try

@@ -70,8 +70,15 @@ Public Class Range
         End Get
     End Property
 
+    ''' <summary>As in Excel, the merged cell keeps only the contents of the upper-left cell.</summary>
     Public Sub Merge(Optional ByVal Across As Object = Nothing)
+        For r = Row1 To Row2
+            For c = Col1 To Col2
+                If r > Row1 Or c > Col1 Then Sheet.SetCell(r, c, Nothing)
+            Next
+        Next
         MergeCells = True
+        Sheet.Book.AutoSave()
     End Sub
 
     Public Sub Copy()
