@@ -53,7 +53,7 @@ Partial Public Class LevelClass
             Dim dLevelDist As Double
 
             ' The date text follows the current culture's long date pattern.
-            strDtm = dtmObs.ToLongDateString.ToString
+            strDtm = dtmObs.ToLongDateString
             dTestSum = 0
             dTestHSum = 0
 
@@ -69,7 +69,7 @@ Partial Public Class LevelClass
             ' method saves again, so the written sheets exist only in the visible Excel window
             ' until the user saves them. An invalid path throws and lands in the Catch.
             xlWorkBook.SaveAs(strFileOut)
-            xlWorkSheet = CType(xlApp.ActiveWorkbook.ActiveSheet, Excel.Worksheet)
+            xlWorkSheet = xlApp.ActiveWorkbook.ActiveSheet
             For iSheetStaInx = 0 To iStaCount - 1
 
                 ' When the opened file is type 11 and dPreLen is 100000, the four staff readings
@@ -85,7 +85,7 @@ Partial Public Class LevelClass
                     ' Worksheets.Add inserts the new sheet before the active one and activates it,
                     ' so later lines end up to the left of earlier ones in the tab order.
                     xlWorkBook.Worksheets.Add()
-                    xlWorkSheet = CType(xlApp.ActiveWorkbook.ActiveSheet, Excel.Worksheet)
+                    xlWorkSheet = xlApp.ActiveWorkbook.ActiveSheet
 
                     xlWorkSheet.Cells(1, 4) = "二等电子水准测量记录手簿"
                     '*****************************天气等信息的设置*****************************
@@ -337,7 +337,6 @@ Partial Public Class LevelClass
                     ' Names containing : \ / ? * [ ], or already used in the workbook, throw here and
                     ' the Catch ends the whole export.
                     xlWorkSheet.Name = Left(iLastLineNo & " " & Me.LvStat(iLineStaInx).strStName & "至" & Me.LvStat(iSheetStaInx).strEndName, 31)
-                    dSectionSum = dTestSum - dTestHSum
 
                     ' Column C in the first two summary rows is set to text before the point names
                     ' are written, so numeric-looking names are kept as typed.

@@ -20,11 +20,10 @@ Partial Public Class LevelClass
 		'******************************************
 		Dim iJiole As Integer = 0
 		Dim bIsChangeLine As Boolean = False '是否换线
-		Dim DZJC1, DZJC2 As Double
 		Dim strRcdStr(14) As String
 		Dim strDate As Date
 		Dim iCntSt, iStat, iStDgn, iCnt As Integer
-		Dim dDistL, dKmCnt, dDist As Double
+		Dim dDist As Double
 		Dim frmRcdObsInfor As New DiniObsInfor
 
 		If frmRcdObsInfor.ShowDialog() <> Windows.Forms.DialogResult.OK Then
@@ -76,11 +75,7 @@ Partial Public Class LevelClass
 			iCntSt = 0
 			iStCnt = 0
 
-			strLen = strDate.ToLongDateString.ToString
-
-			dDistL = dKmCnt = 0
-			DZJC2 = k = 0
-			DZJC1 = 0
+			strLen = strDate.ToLongDateString
 
 			'实例化应用程序对象
 			ObjExcel = CreateObject("Excel.Application")
@@ -205,9 +200,6 @@ Partial Public Class LevelClass
 
 					' Per-line counters restart here. iEndY = 0 marks that the line's first row is
 					' not yet placed.
-					dDistL = dKmCnt = 0
-					DZJC2 = k = 0
-					DZJC1 = 0
 					' iStCnt is the index of this line's first record. It drives the row offset
 					' and the summary's start point.
 					iStCnt = iStat
@@ -288,11 +280,6 @@ Partial Public Class LevelClass
 						objexcelBookSheet.Range("G" & iEndY + 2, (Type.Missing)).FormatConditions.Add(Microsoft.Office.Interop.Excel.XlFormatConditionType.xlExpression, Microsoft.Office.Interop.Excel.XlFormatConditionOperator.xlEqual, "=ABS($G$" & iEndY + 2 & ")>" & Me.SDegreeInfo(0).dMainAssDifHigh.ToString("F1"))
 						objexcelBookSheet.Range("G" & iEndY + 2, (Type.Missing)).FormatConditions(1).Interior.ColorIndex = 7
 
-						' Dividing by 2000 averages the two distances and converts metres to km.
-						' Example: (30.1+30.3)/2000 = 0.0302 km.
-						dDistL = dDistL + (Me.LvStat(iStat).dDistF1 + Me.LvStat(iStat).dDistF2) / 2000
-						dKmCnt = dKmCnt + (Me.LvStat(iStat).dDistB1 + Me.LvStat(iStat).dDistB2) / 2000
-
 						objexcelBookSheet.Range("I" & iEndY & ":" & "I" & iEndY + 2, (Type.Missing)).VerticalAlignment = XlVAlign.xlVAlignBottom
 						objexcelBookSheet.Range("A" & iEndY & ":" & "B" & iEndY + 3, (Type.Missing)).HorizontalAlignment = XlVAlign.xlVAlignCenter
 					Else
@@ -337,9 +324,6 @@ Partial Public Class LevelClass
 						objexcelBookSheet.Range("G" & iEndY + 2, (Type.Missing)).FormatConditions.Delete()
 						objexcelBookSheet.Range("G" & iEndY + 2, (Type.Missing)).FormatConditions.Add(Microsoft.Office.Interop.Excel.XlFormatConditionType.xlExpression, Microsoft.Office.Interop.Excel.XlFormatConditionOperator.xlEqual, "=ABS($G$" & iEndY + 2 & ")>" & Me.SDegreeInfo(0).dMainAssDifHigh.ToString("F1"))
 						objexcelBookSheet.Range("G" & iEndY + 2, (Type.Missing)).FormatConditions(1).Interior.ColorIndex = 7
-
-						dDistL = dDistL + (Me.LvStat(iStat).dDistF1 + Me.LvStat(iStat).dDistF2) / 2000
-						dKmCnt = dKmCnt + (Me.LvStat(iStat).dDistB1 + Me.LvStat(iStat).dDistB2) / 2000
 
 						objexcelBookSheet.Range("I" & iEndY & ":" & "I" & iEndY + 2, (Type.Missing)).VerticalAlignment = XlVAlign.xlVAlignBottom
 						objexcelBookSheet.Range("A" & iEndY & ":" & "B" & iEndY + 3, (Type.Missing)).HorizontalAlignment = XlVAlign.xlVAlignCenter
@@ -419,7 +403,6 @@ Partial Public Class LevelClass
 					' already used in the workbook throws here and ends the export in the Catch.
 					objexcelBookSheet.Name = Left(iCntSt & " " & Me.LvStat(iStCnt).strStName & "至" & Me.LvStat(iStat).strEndName, 31)
 
-					dDist = dDistL - dKmCnt '测段长度
 					objexcelBookSheet.Cells(2, 2) = Me.LvStat(iStCnt).strStName '测段起点
 					objexcelBookSheet.Cells(2, 4) = Me.LvStat(iStat).strEndName '测段终点
 
@@ -441,7 +424,6 @@ Partial Public Class LevelClass
 					objexcelBookSheet.Cells(iEndY, 2) = "测段起点"
 					objexcelBookSheet.Cells(iEndY, 3) = Me.LvStat(iStCnt).strStName
 
-					dDistL = dDistL - (objexcelBookSheet.Range("D" & iEndY).Value / 1000)
 					' Back total minus fore total, converted from km to m. Example: 1.2040 -
 					' 1.2015 km gives 2.50 m.
 					dDist = (dTmp - dTmpCnt) * 10 ^ 3
