@@ -8,8 +8,8 @@ Partial Public Class LevelClass
     ''' 导出到excel文件,中文标示
     ''' </summary>
     Public Sub ExportExcelRcdFileZH(ByVal strFileOut As String)
-        Dim dSumDifH As Double, dSumBack As Double
-        Dim dTestSum As Double, dTestHSum As Double, dSectionSum As Double
+        Dim dSumDifH As Double, dSumDifHSinceBm As Double
+        Dim dSumFrontDist As Double, dSumBackDist As Double, dSectionSum As Double
 
         Dim objDiniObsInfor As New DiniObsInfor, isCollected As Boolean = False
         ' Cancelling the dialog returns before Excel is started.
@@ -54,12 +54,12 @@ Partial Public Class LevelClass
 
             ' The date text follows the current culture's long date pattern.
             strDtm = dtmObs.ToLongDateString
-            dTestSum = 0
-            dTestHSum = 0
+            dSumFrontDist = 0
+            dSumBackDist = 0
 
             dSumDifH = 0
             dLevelDist = 0
-            dSumBack = 0
+            dSumDifHSinceBm = 0
 
             xlApp = CreateObject("Excel.Application")
             xlApp.Visible = True
@@ -181,11 +181,11 @@ Partial Public Class LevelClass
 
                     ' The accumulators restart for every sheet, so each summary covers one line
                     ' only.
-                    dTestSum = 0
-                    dTestHSum = 0
+                    dSumFrontDist = 0
+                    dSumBackDist = 0
                     dSumDifH = 0
                     dLevelDist = 0
-                    dSumBack = 0
+                    dSumDifHSinceBm = 0
                     iLineStaInx = iSheetStaInx
                 End If
                 ' Each station takes three rows: back readings, front readings, then differences.
@@ -213,14 +213,14 @@ Partial Public Class LevelClass
 
                 xlWorkSheet.Cells(iRowInx + 1, 8) = dLevelDist.ToString("F5")
                 dSumDifH += dLevelDist
-                dSumBack += dLevelDist
+                dSumDifHSinceBm += dLevelDist
 
                 ' Only when the end point name lacks "TP" is the running sum written to the remark
                 ' column and reset. Consecutive "TP" points keep accumulating. It goes in the first
                 ' row, which the merged remark cell below keeps, and shows at its bottom.
                 If Me.LvStat(iSheetStaInx).strEndName.IndexOf("TP") < 0 Then
-                    xlWorkSheet.Cells(iRowInx, 9) = dSumBack.ToString("F5")
-                    dSumBack = 0
+                    xlWorkSheet.Cells(iRowInx, 9) = dSumDifHSinceBm.ToString("F5")
+                    dSumDifHSinceBm = 0
                 End If
 
                 '******小计******
@@ -261,8 +261,8 @@ Partial Public Class LevelClass
                     xlWorkSheet.Range("G" & iRowInx + 2).FormatConditions.Item(1).Interior.ColorIndex = 7  '改变颜色显示
 
                     '******累计******
-                    dTestSum += Me.LvStat(iSheetStaInx).dDistF1 / 1000
-                    dTestHSum += Me.LvStat(iSheetStaInx).dDistB1 / 1000
+                    dSumFrontDist += Me.LvStat(iSheetStaInx).dDistF1 / 1000
+                    dSumBackDist += Me.LvStat(iSheetStaInx).dDistB1 / 1000
 
                 Else '不是本页的第一站，输出累计差
                     xlWorkSheet.Cells(iRowInx + 2, 3) = "=C" & iRowInx & "-C" & iRowInx + 1
@@ -295,8 +295,8 @@ Partial Public Class LevelClass
                     xlWorkSheet.Range("G" & iRowInx + 2).FormatConditions.Item(1).Interior.ColorIndex = 7
 
                     '******累计******
-                    dTestSum += Me.LvStat(iSheetStaInx).dDistF1 / 1000
-                    dTestHSum += Me.LvStat(iSheetStaInx).dDistB1 / 1000
+                    dSumFrontDist += Me.LvStat(iSheetStaInx).dDistF1 / 1000
+                    dSumBackDist += Me.LvStat(iSheetStaInx).dDistB1 / 1000
                 End If
 
                 xlWorkSheet.Range("I" & iRowInx & ":I" & (iRowInx + 2)).Merge(0)
@@ -346,7 +346,7 @@ Partial Public Class LevelClass
                     xlWorkSheet.Cells(iRowInx, 3) = Me.LvStat(iLineStaInx).strStName
                     ' Back total minus front total, in km, converted to m. Example: back 1.2500 km
                     ' and front 1.2485 km give 1.5.
-                    dSectionSum = (dTestHSum - dTestSum) * 1000
+                    dSectionSum = (dSumBackDist - dSumFrontDist) * 1000
 
                     xlWorkSheet.Cells(iRowInx + 1, 2) = "测段终点"
                     xlWorkSheet.Cells(iRowInx + 1, 3) = Me.LvStat(iSheetStaInx).strEndName
@@ -355,17 +355,17 @@ Partial Public Class LevelClass
                     xlWorkSheet.Cells(iRowInx + 1, 7) = "m"
 
                     xlWorkSheet.Cells(iRowInx + 2, 2) = "累计前距"
-                    xlWorkSheet.Cells(iRowInx + 2, 3) = dTestSum.ToString("F3")
+                    xlWorkSheet.Cells(iRowInx + 2, 3) = dSumFrontDist.ToString("F3")
                     xlWorkSheet.Cells(iRowInx + 2, 4) = "km"
                     xlWorkSheet.Cells(iRowInx + 2, 5) = "累计高差"
                     xlWorkSheet.Cells(iRowInx + 2, 6) = dSumDifH.ToString("F5")
                     xlWorkSheet.Cells(iRowInx + 2, 7) = "m"
                     ' The section length is front plus back distance in km. dSectionSum is reused
                     ' here after its metre value was written to the cell above.
-                    dSectionSum = dTestSum + dTestHSum
+                    dSectionSum = dSumFrontDist + dSumBackDist
 
                     xlWorkSheet.Cells(iRowInx + 3, 2) = "累计后距"
-                    xlWorkSheet.Cells(iRowInx + 3, 3) = dTestHSum.ToString("F3")
+                    xlWorkSheet.Cells(iRowInx + 3, 3) = dSumBackDist.ToString("F3")
                     xlWorkSheet.Cells(iRowInx + 3, 4) = "km"
                     xlWorkSheet.Cells(iRowInx + 3, 5) = "测段距离"
                     xlWorkSheet.Cells(iRowInx + 3, 6) = dSectionSum.ToString("F3")

@@ -18,11 +18,11 @@ Partial Public Class LevelClass
 		'输出用中华工程测量管理软件(TCMS)导出的Excel测量数据文件
 		'外业记录结果
 		'******************************************
-		Dim iJiole As Integer = 0
+		Dim iZjdCnt As Integer = 0
 		Dim bIsChangeLine As Boolean = False '是否换线
 		Dim strRcdStr(14) As String
-		Dim strDate As Date
-		Dim iCntSt, iStat, iStDgn, iCnt As Integer
+		Dim dtmObs As Date
+		Dim iLastLineNo, iStat, iStaCount, iCnt As Integer
 		Dim dDist As Double
 		Dim frmRcdObsInfor As New DiniObsInfor
 
@@ -44,13 +44,13 @@ Partial Public Class LevelClass
 		strRcdStr(11) = frmRcdObsInfor.textRuleFCons.Text
 		strRcdStr(12) = frmRcdObsInfor.textRuleBNum.Text
 		strRcdStr(13) = frmRcdObsInfor.textRuleBCons.Text
-		strDate = frmRcdObsInfor.dateTimeObs.Value
+		dtmObs = frmRcdObsInfor.dateTimeObs.Value
 
 		'将观测数据表格化处理
 		Call LvStationArr.TrimToSize()
-		iStDgn = LvStationArr.Count
+		iStaCount = LvStationArr.Count
 
-		If iStDgn <= 0 Then
+		If iStaCount <= 0 Then
 			Exit Sub
 		End If
 
@@ -60,11 +60,11 @@ Partial Public Class LevelClass
 
 		Dim iEndY As Integer
 
-		Dim strLen As String
-		Dim k As Double
-		Dim dTmpCnt As Double
-		Dim iStCnt As Integer
-		Dim dTmp As Double
+		Dim strDtm As String
+		Dim dLevelDist As Double
+		Dim dSumFrontDist As Double
+		Dim iLineStaInx As Integer
+		Dim dSumBackDist As Double
 
 		'******************************************
 		'******************************************
@@ -72,10 +72,10 @@ Partial Public Class LevelClass
 		Dim lvStatRead() As LevelStation = Me.LvStat
 		Try
 			Me.LvStat = Me.LvStat.Clone()
-			iCntSt = 0
-			iStCnt = 0
+			iLastLineNo = 0
+			iLineStaInx = 0
 
-			strLen = strDate.ToLongDateString
+			strDtm = dtmObs.ToLongDateString
 
 			'实例化应用程序对象
 			ObjExcel = CreateObject("Excel.Application")
@@ -93,7 +93,7 @@ Partial Public Class LevelClass
 			'********************************************************************
 			'初始化单元格
 			'********************************************************************
-			For iStat = 0 To iStDgn - 1
+			For iStat = 0 To iStaCount - 1
 				' The division goes to the export's copy of LvStat; the stored readings are left as
 				' they were opened.
 				If m_iOpenFileType = 11 And Me.SDegreeInfo(0).dPreLen = 100000 Then '索佳格式，单位为米。转换为毫米
@@ -103,9 +103,9 @@ Partial Public Class LevelClass
 					Me.LvStat(iStat).dFront2 = Me.LvStat(iStat).dFront2 / Me.SDegreeInfo(0).dPreLen
 				End If
 
-				' A new sheet starts whenever the line number changes. iCntSt starts at 0, so
+				' A new sheet starts whenever the line number changes. iLastLineNo starts at 0, so
 				' leading records with line number 0 go to the workbook's initial sheet.
-				If Me.LvStat(iStat).iLineNum <> iCntSt Then
+				If Me.LvStat(iStat).iLineNum <> iLastLineNo Then
 					' Worksheets.Add inserts the sheet before the active one and activates it, so
 					' the next line picks up the new sheet. Lines therefore appear in reverse
 					' order in the tab bar.
@@ -180,7 +180,7 @@ Partial Public Class LevelClass
 
 					' Storing the line number here means a new sheet is made only at the next
 					' change.
-					iCntSt = Me.LvStat(iStat).iLineNum
+					iLastLineNo = Me.LvStat(iStat).iLineNum
 
 					'设置列宽
 					objexcelBookSheet.Range("A1", "I8").Columns.ColumnWidth = 7.5
@@ -200,19 +200,19 @@ Partial Public Class LevelClass
 
 					' Per-line counters restart here. iEndY = 0 marks that the line's first row is
 					' not yet placed.
-					' iStCnt is the index of this line's first record. It drives the row offset
+					' iLineStaInx is the index of this line's first record. It drives the row offset
 					' and the summary's start point.
-					iStCnt = iStat
+					iLineStaInx = iStat
 					iEndY = 0
 				End If
 
 				If Me.LvStat(iStat).iZjd <> 1 Then
 					'仪器站别
 					If iEndY = 0 Then
-						' A line's first station starts at row 8. The offset from iStCnt only
+						' A line's first station starts at row 8. The offset from iLineStaInx only
 						' matters if the line begins with intermediate points. Later stations just
 						' follow the previous difference row.
-						iEndY = (iStat - iStCnt) * 3 + 8
+						iEndY = (iStat - iLineStaInx) * 3 + 8
 					Else
 						iEndY = iEndY + 1
 					End If
@@ -234,14 +234,14 @@ Partial Public Class LevelClass
 					' Summing all four distances and halving gives mean back plus mean fore.
 					' Example: (30.1+30.3+29.8+30.0)/2 = 60.1.
 					objexcelBookSheet.Cells(iEndY + 1, 9) = ((Me.LvStat(iStat).dDistB1 + Me.LvStat(iStat).dDistB2 + Me.LvStat(iStat).dDistF1 + Me.LvStat(iStat).dDistF2) / 2).ToString("F4")
-					k = Me.CalLevelDis(Me.LvStat(iStat).dBack1, Me.LvStat(iStat).dBack2, Me.LvStat(iStat).dFront1, Me.LvStat(iStat).dFront2, 5)
-					objexcelBookSheet.Cells(iEndY + 1, 8) = (k).ToString("F5")
+					dLevelDist = Me.CalLevelDis(Me.LvStat(iStat).dBack1, Me.LvStat(iStat).dBack2, Me.LvStat(iStat).dFront1, Me.LvStat(iStat).dFront2, 5)
+					objexcelBookSheet.Cells(iEndY + 1, 8) = (dLevelDist).ToString("F5")
 
 					objexcelBookSheet.Cells(iEndY + 1, 10) = Me.LvStat(iStat).dHighFk.ToString("F5")
 
 					' On a line's first station, the start elevation goes on the back row, and D
 					' starts equal to C.
-					If iStat - iStCnt = 0 Then
+					If iStat - iLineStaInx = 0 Then
 						objexcelBookSheet.Cells(iEndY, 10) = Me.LvStat(iStat).dHighBk.ToString("F5")
 
 						'this barr is first station
@@ -290,16 +290,16 @@ Partial Public Class LevelClass
 
 						If Not (Me.LvStat(iStat - 1).iZjd = 1) Then
 							' Column D keeps a running sum by adding this station's C difference
-							' to the previous station's D cell. iJiole counts the intermediate
+							' to the previous station's D cell. iZjdCnt counts the intermediate
 							' rows written since that station, so the offset steps back over them.
 							' Example: the previous difference row is r+2, and two intermediate
 							' rows (r+4, r+5) follow. This station then starts at r+6, and 6-2-2
 							' points back to r+2.
-							objexcelBookSheet.Cells(iEndY + 2, 4) = "=D" & iEndY - iJiole - 1 & "+C" & iEndY + 2
+							objexcelBookSheet.Cells(iEndY + 2, 4) = "=D" & iEndY - iZjdCnt - 1 & "+C" & iEndY + 2
 						Else
 							' The extra 1 covers the "中间点法" header row written before a run of
 							' intermediate points.
-							objexcelBookSheet.Cells(iEndY + 2, 4) = "=D" & iEndY - iJiole - 2 & "+C" & iEndY + 2
+							objexcelBookSheet.Cells(iEndY + 2, 4) = "=D" & iEndY - iZjdCnt - 2 & "+C" & iEndY + 2
 						End If
 
 						objexcelBookSheet.Range("D" & iEndY + 2, (Type.Missing)).FormatConditions.Delete()
@@ -338,7 +338,7 @@ Partial Public Class LevelClass
 					objexcelBookSheet.Range("A" & iEndY & ":" & "B" & iEndY + 2, (Type.Missing)).VerticalAlignment = XlVAlign.xlVAlignCenter
 
 					' The count of intermediate rows restarts after each normal station.
-					iJiole = 0
+					iZjdCnt = 0
 					' iEndY is left on the difference row, so the next block starts right below
 					' it.
 					iEndY = iEndY + 2
@@ -367,30 +367,30 @@ Partial Public Class LevelClass
 					objexcelBookSheet.Cells(iEndY, 9) = (Me.LvStat(iStat).dDistF1).ToString("F3")
 					objexcelBookSheet.Cells(iEndY, 10) = (Me.LvStat(iStat).dHighFk).ToString("F5")
 
-					k = Me.CalLevelDis(Me.LvStat(iStat).dBack1, Me.LvStat(iStat).dBack2, Me.LvStat(iStat).dFront1, Me.LvStat(iStat).dFront2, 5)
-					objexcelBookSheet.Cells(iEndY, 8) = (k).ToString("F5")
+					dLevelDist = Me.CalLevelDis(Me.LvStat(iStat).dBack1, Me.LvStat(iStat).dBack2, Me.LvStat(iStat).dFront1, Me.LvStat(iStat).dFront2, 5)
+					objexcelBookSheet.Cells(iEndY, 8) = (dLevelDist).ToString("F5")
 
 					If Not (Me.LvStat(iStat + 1).iZjd = 1) Then
-						' iEndY - iJiole - 1 is the header row of this run of intermediate points.
+						' iEndY - iZjdCnt - 1 is the header row of this run of intermediate points.
 						' The block is merged and bordered only once the next record is a normal
 						' station.
-						objexcelBookSheet.Range("A" & iEndY - iJiole - 1 & ":" & "A" & iEndY, (Type.Missing)).Merge(0)
-						objexcelBookSheet.Range("A" & iEndY - iJiole - 1 & ":" & "J" & iEndY, (Type.Missing)).Borders.LineStyle = (XlLineStyle.xlContinuous)
-						objexcelBookSheet.Range("A" & iEndY - iJiole - 1 & ":" & "J" & iEndY, (Type.Missing)).Borders.Weight = (XlBorderWeight.xlMedium)
-						objexcelBookSheet.Range("A" & iEndY - iJiole - 1 & ":" & "J" & iEndY, (Type.Missing)).Borders(XlBordersIndex.xlInsideHorizontal).Weight = XlBorderWeight.xlThin
-						objexcelBookSheet.Range("A" & iEndY - iJiole - 1 & ":" & "J" & iEndY, (Type.Missing)).Borders(XlBordersIndex.xlInsideVertical).Weight = XlBorderWeight.xlThin
-						objexcelBookSheet.Range("A" & iEndY - iJiole - 1 & ":" & "J" & iEndY, (Type.Missing)).VerticalAlignment = XlVAlign.xlVAlignCenter
+						objexcelBookSheet.Range("A" & iEndY - iZjdCnt - 1 & ":" & "A" & iEndY, (Type.Missing)).Merge(0)
+						objexcelBookSheet.Range("A" & iEndY - iZjdCnt - 1 & ":" & "J" & iEndY, (Type.Missing)).Borders.LineStyle = (XlLineStyle.xlContinuous)
+						objexcelBookSheet.Range("A" & iEndY - iZjdCnt - 1 & ":" & "J" & iEndY, (Type.Missing)).Borders.Weight = (XlBorderWeight.xlMedium)
+						objexcelBookSheet.Range("A" & iEndY - iZjdCnt - 1 & ":" & "J" & iEndY, (Type.Missing)).Borders(XlBordersIndex.xlInsideHorizontal).Weight = XlBorderWeight.xlThin
+						objexcelBookSheet.Range("A" & iEndY - iZjdCnt - 1 & ":" & "J" & iEndY, (Type.Missing)).Borders(XlBordersIndex.xlInsideVertical).Weight = XlBorderWeight.xlThin
+						objexcelBookSheet.Range("A" & iEndY - iZjdCnt - 1 & ":" & "J" & iEndY, (Type.Missing)).VerticalAlignment = XlVAlign.xlVAlignCenter
 					End If
 
-					iJiole = iJiole + 1
+					iZjdCnt = iZjdCnt + 1
 				End If
 
 
 				' A line ends at the last index or where the next record has another line number.
 				' The summary block is then appended.
-				If iStat = iStDgn - 1 Then
+				If iStat = iStaCount - 1 Then
 					bIsChangeLine = True
-				ElseIf iStat < iStDgn Then
+				ElseIf iStat < iStaCount Then
 					If Me.LvStat(iStat).iLineNum <> Me.LvStat(iStat + 1).iLineNum Then
 						bIsChangeLine = True
 					End If
@@ -401,19 +401,19 @@ Partial Public Class LevelClass
 					iEndY = iEndY + 1
 					' Excel rejects sheet names over 31 characters, so the name is cut to 31. One
 					' already used in the workbook throws here and ends the export in the Catch.
-					objexcelBookSheet.Name = Left(iCntSt & " " & Me.LvStat(iStCnt).strStName & "至" & Me.LvStat(iStat).strEndName, 31)
+					objexcelBookSheet.Name = Left(iLastLineNo & " " & Me.LvStat(iLineStaInx).strStName & "至" & Me.LvStat(iStat).strEndName, 31)
 
-					objexcelBookSheet.Cells(2, 2) = Me.LvStat(iStCnt).strStName '测段起点
+					objexcelBookSheet.Cells(2, 2) = Me.LvStat(iLineStaInx).strStName '测段起点
 					objexcelBookSheet.Cells(2, 4) = Me.LvStat(iStat).strEndName '测段终点
 
-					dTmpCnt = 0
-					dTmp = 0
+					dSumFrontDist = 0
+					dSumBackDist = 0
 					' Totals are rebuilt over every non-intermediate record with this line number
 					' anywhere in the array, in km.
 					For iCnt = 0 To UBound(Me.LvStat, 1)
-						If Me.LvStat(iCnt).iLineNum = iCntSt And Not Me.LvStat(iCnt).iZjd = 1 Then
-							dTmpCnt = dTmpCnt + (Me.LvStat(iCnt).dDistF1 + Me.LvStat(iCnt).dDistF2) / 2000
-							dTmp = dTmp + (Me.LvStat(iCnt).dDistB1 + Me.LvStat(iCnt).dDistB2) / 2000
+						If Me.LvStat(iCnt).iLineNum = iLastLineNo And Not Me.LvStat(iCnt).iZjd = 1 Then
+							dSumFrontDist = dSumFrontDist + (Me.LvStat(iCnt).dDistF1 + Me.LvStat(iCnt).dDistF2) / 2000
+							dSumBackDist = dSumBackDist + (Me.LvStat(iCnt).dDistB1 + Me.LvStat(iCnt).dDistB2) / 2000
 						End If
 					Next
 
@@ -422,11 +422,11 @@ Partial Public Class LevelClass
 					objexcelBookSheet.Range("C" & iEndY & ":" & "C" & (iEndY + 1), Type.Missing).NumberFormatLocal = "@"
 					objexcelBookSheet.Cells(iEndY, 1) = "测段计算"
 					objexcelBookSheet.Cells(iEndY, 2) = "测段起点"
-					objexcelBookSheet.Cells(iEndY, 3) = Me.LvStat(iStCnt).strStName
+					objexcelBookSheet.Cells(iEndY, 3) = Me.LvStat(iLineStaInx).strStName
 
 					' Back total minus fore total, converted from km to m. Example: 1.2040 -
 					' 1.2015 km gives 2.50 m.
-					dDist = (dTmp - dTmpCnt) * 10 ^ 3
+					dDist = (dSumBackDist - dSumFrontDist) * 10 ^ 3
 
 					objexcelBookSheet.Cells(iEndY + 1, 2) = "测段终点"
 					objexcelBookSheet.Cells(iEndY + 1, 3) = Me.LvStat(iStat).strEndName
@@ -435,18 +435,18 @@ Partial Public Class LevelClass
 					objexcelBookSheet.Cells(iEndY + 1, 7) = "m"
 
 					objexcelBookSheet.Cells(iEndY + 2, 2) = "累计前距"
-					objexcelBookSheet.Cells(iEndY + 2, 3) = dTmpCnt.ToString("F5")
+					objexcelBookSheet.Cells(iEndY + 2, 3) = dSumFrontDist.ToString("F5")
 					objexcelBookSheet.Cells(iEndY + 2, 4) = "km"
 
 					objexcelBookSheet.Cells(iEndY + 2, 5) = "累计高差"
-					objexcelBookSheet.Cells(iEndY + 2, 6) = (Me.LvStat(iStat).dHighFk - Me.LvStat(iStCnt).dHighBk)
+					objexcelBookSheet.Cells(iEndY + 2, 6) = (Me.LvStat(iStat).dHighFk - Me.LvStat(iLineStaInx).dHighBk)
 					objexcelBookSheet.Cells(iEndY + 2, 7) = "m"
 
 					' Segment length is fore total plus back total, in km.
-					dDist = dTmpCnt + dTmp
+					dDist = dSumFrontDist + dSumBackDist
 
 					objexcelBookSheet.Cells(iEndY + 3, 2) = "累计后距"
-					objexcelBookSheet.Cells(iEndY + 3, 3) = dTmp.ToString("F5")
+					objexcelBookSheet.Cells(iEndY + 3, 3) = dSumBackDist.ToString("F5")
 					objexcelBookSheet.Cells(iEndY + 3, 4) = "km"
 					objexcelBookSheet.Cells(iEndY + 3, 5) = "测段距离"
 					objexcelBookSheet.Cells(iEndY + 3, 6) = dDist.ToString("F5")
@@ -456,7 +456,7 @@ Partial Public Class LevelClass
 					objexcelBookSheet.Cells(iEndY + 4, 2) = strRcdStr(5)
 					objexcelBookSheet.Cells(iEndY + 4, 4) = "复核："
 					objexcelBookSheet.Cells(iEndY + 4, 5) = strRcdStr(6)
-					objexcelBookSheet.Cells(iEndY + 4, 8) = strLen
+					objexcelBookSheet.Cells(iEndY + 4, 8) = strDtm
 
 					objexcelBookSheet.Range("H" & iEndY + 4 & ":" & "I" & iEndY + 4, Type.Missing).Merge(0)
 
