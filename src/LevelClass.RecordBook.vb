@@ -161,10 +161,9 @@ Partial Public Class LevelClass
 
                     xlWorkSheet.Range("A5", "I8").Borders.LineStyle = Excel.XlLineStyle.xlContinuous
                     xlWorkSheet.Range("A5", "I8").Borders.Weight = Excel.XlBorderWeight.xlMedium
-                    ' Borders 12 and 11 are the inside horizontal and inside vertical lines. The
-                    ' outer edge stays medium and the inner grid becomes thin.
-                    xlWorkSheet.Range("A5", "I8").Borders(12).Weight = Excel.XlBorderWeight.xlThin
-                    xlWorkSheet.Range("A5", "I8").Borders(11).Weight = Excel.XlBorderWeight.xlThin
+                    ' The outer edge stays medium and the inner grid becomes thin.
+                    xlWorkSheet.Range("A5", "I8").Borders(Excel.XlBordersIndex.xlInsideHorizontal).Weight = Excel.XlBorderWeight.xlThin
+                    xlWorkSheet.Range("A5", "I8").Borders(Excel.XlBordersIndex.xlInsideVertical).Weight = Excel.XlBorderWeight.xlThin
 
                     '*****************************初始赋值和间隔表格宽度的设置*****************************
                     iLastLineNo = Me.LvStat(iSheetStaInx).iLineNum
@@ -301,13 +300,13 @@ Partial Public Class LevelClass
 
                 xlWorkSheet.Range("I" & iRowInx & ":I" & (iRowInx + 2)).Merge(0)
                 xlWorkSheet.Range("I" & iRowInx & ":I" & (iRowInx + 2)).VerticalAlignment = Excel.XlVAlign.xlVAlignBottom
-                xlWorkSheet.Range("A" & iRowInx & ":B" & (iRowInx + 3)).HorizontalAlignment = Excel.XlVAlign.xlVAlignCenter
+                xlWorkSheet.Range("A" & iRowInx & ":B" & (iRowInx + 3)).HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
                 xlWorkSheet.Range("A" & iRowInx & ":A" & (iRowInx + 2)).Merge(0)
 
                 xlWorkSheet.Range("A" & iRowInx & ":I" & (iRowInx + 2)).Borders.LineStyle = Excel.XlLineStyle.xlContinuous
                 xlWorkSheet.Range("A" & iRowInx & ":I" & (iRowInx + 2)).Borders.Weight = Excel.XlBorderWeight.xlMedium
-                xlWorkSheet.Range("A" & iRowInx & ":I" & (iRowInx + 2)).Borders(12).Weight = Excel.XlBorderWeight.xlThin
-                xlWorkSheet.Range("A" & iRowInx & ":I" & (iRowInx + 2)).Borders(11).Weight = Excel.XlBorderWeight.xlThin
+                xlWorkSheet.Range("A" & iRowInx & ":I" & (iRowInx + 2)).Borders(Excel.XlBordersIndex.xlInsideHorizontal).Weight = Excel.XlBorderWeight.xlThin
+                xlWorkSheet.Range("A" & iRowInx & ":I" & (iRowInx + 2)).Borders(Excel.XlBordersIndex.xlInsideVertical).Weight = Excel.XlBorderWeight.xlThin
                 xlWorkSheet.Range("A" & iRowInx & ":B" & (iRowInx + 2)).VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
 
                 '******统计******
@@ -382,9 +381,9 @@ Partial Public Class LevelClass
                     xlWorkSheet.Range("A" & iRowInx & ":I" & (iRowInx + 3)).Font.Size = 10
                     xlWorkSheet.Range("A" & iRowInx & ":I" & (iRowInx + 3)).Borders.LineStyle = Excel.XlLineStyle.xlContinuous
                     xlWorkSheet.Range("A" & iRowInx & ":I" & (iRowInx + 3)).Borders.Weight = Excel.XlBorderWeight.xlMedium
-                    xlWorkSheet.Range("A" & iRowInx & ":I" & (iRowInx + 3)).Borders(12).Weight = Excel.XlBorderWeight.xlThin
-                    xlWorkSheet.Range("A" & iRowInx & ":I" & (iRowInx + 3)).Borders(11).Weight = Excel.XlBorderWeight.xlThin
-                    xlWorkSheet.Range("A" & iRowInx & ":I" & (iRowInx + 3)).HorizontalAlignment = Excel.XlVAlign.xlVAlignCenter
+                    xlWorkSheet.Range("A" & iRowInx & ":I" & (iRowInx + 3)).Borders(Excel.XlBordersIndex.xlInsideHorizontal).Weight = Excel.XlBorderWeight.xlThin
+                    xlWorkSheet.Range("A" & iRowInx & ":I" & (iRowInx + 3)).Borders(Excel.XlBordersIndex.xlInsideVertical).Weight = Excel.XlBorderWeight.xlThin
+                    xlWorkSheet.Range("A" & iRowInx & ":I" & (iRowInx + 3)).HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
 
                     ' Number formats are applied after all station rows exist, covering row 9 down
                     ' to the summary's first row.

@@ -281,7 +281,7 @@ Partial Public Class LevelClass
 						objexcelBookSheet.Range("G" & iEndY + 2, (Type.Missing)).FormatConditions(1).Interior.ColorIndex = 7
 
 						objexcelBookSheet.Range("I" & iEndY & ":" & "I" & iEndY + 2, (Type.Missing)).VerticalAlignment = XlVAlign.xlVAlignBottom
-						objexcelBookSheet.Range("A" & iEndY & ":" & "B" & iEndY + 3, (Type.Missing)).HorizontalAlignment = XlVAlign.xlVAlignCenter
+						objexcelBookSheet.Range("A" & iEndY & ":" & "B" & iEndY + 3, (Type.Missing)).HorizontalAlignment = XlHAlign.xlHAlignCenter
 					Else
 						objexcelBookSheet.Cells(iEndY + 2, 3) = "=C" & iEndY & "-C" & iEndY + 1
 						objexcelBookSheet.Range("C" & iEndY + 2, (Type.Missing)).FormatConditions.Delete()
@@ -326,7 +326,7 @@ Partial Public Class LevelClass
 						objexcelBookSheet.Range("G" & iEndY + 2, (Type.Missing)).FormatConditions(1).Interior.ColorIndex = 7
 
 						objexcelBookSheet.Range("I" & iEndY & ":" & "I" & iEndY + 2, (Type.Missing)).VerticalAlignment = XlVAlign.xlVAlignBottom
-						objexcelBookSheet.Range("A" & iEndY & ":" & "B" & iEndY + 3, (Type.Missing)).HorizontalAlignment = XlVAlign.xlVAlignCenter
+						objexcelBookSheet.Range("A" & iEndY & ":" & "B" & iEndY + 3, (Type.Missing)).HorizontalAlignment = XlHAlign.xlHAlignCenter
 					End If
 
 					objexcelBookSheet.Range("A" & iEndY & ":" & "A" & iEndY + 2, (Type.Missing)).Merge(0)
@@ -467,7 +467,7 @@ Partial Public Class LevelClass
 					objexcelBookSheet.Range("A" & iEndY & ":" & "J" & iEndY + 3, Type.Missing).Borders.Weight = (XlBorderWeight.xlMedium)
 					objexcelBookSheet.Range("A" & iEndY & ":" & "J" & iEndY + 3, Type.Missing).Borders(XlBordersIndex.xlInsideHorizontal).Weight = XlBorderWeight.xlThin
 					objexcelBookSheet.Range("A" & iEndY & ":" & "J" & iEndY + 3, Type.Missing).Borders(XlBordersIndex.xlInsideVertical).Weight = XlBorderWeight.xlThin
-					objexcelBookSheet.Range("A" & iEndY & ":" & "J" & iEndY + 3, Type.Missing).HorizontalAlignment = XlVAlign.xlVAlignCenter
+					objexcelBookSheet.Range("A" & iEndY & ":" & "J" & iEndY + 3, Type.Missing).HorizontalAlignment = XlHAlign.xlHAlignCenter
 
 					' These formats cover rows 8 through the summary's first row, applied once the
 					' line's rows exist.
