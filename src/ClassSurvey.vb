@@ -28,10 +28,8 @@ Public Class ClassSurvey
                    ByVal X2 As Double, ByVal Y2 As Double) As Double
         Dim ret As Double
         Dim tmp As Double
-        Dim dPi As Double
         Dim dX As Double, dY As Double
 
-        dPi = 4 * Math.Atan(1)	'圆周率
         dX = X2 - X1	'增量
         dY = Y2 - Y1
 
@@ -51,7 +49,7 @@ Public Class ClassSurvey
         Else
             ' Atan only gives the reference angle here. The quadrant branches below restore the
             ' full 0–360 range, e.g. dX=1, dY=-1 gives tmp=45 and ret=315.
-            tmp = Math.Abs(Math.Atan(dY / dX) * 180 / dPi)	'取得非铅垂线上点出位置的角度
+            tmp = Math.Abs(Math.Atan(dY / dX) * 180 / PI())	'取得非铅垂线上点出位置的角度
         End If
 
         '當dY＞ 0及dX ＞0  往 第一象限
@@ -199,7 +197,7 @@ Public Class ClassSurvey
     End Function
 
     '将角度化为DDD.MMSSssss 的形式
-    Public Function spaDFM(ByVal H2 As Double) As [String]
+    Public Function spaDFM(ByVal H2 As Double) As String
         Dim ssss As Double
         ssss = ((H2 - Int(H2)) * 100 - Int((H2 - Int(H2)) * 100)) * 100
         ssss = Math.Abs(ssss - Int(ssss + Math.Pow(10, -8)))
@@ -244,9 +242,7 @@ Public Class ClassSurvey
     ''' </summary>
     Public Function Fhd(ByVal x As Double) As Double
 
-        Dim Idg As Double
-        Idg = (4 * Math.Atan(1))
-        Fhd = x * Idg / 180
+        Fhd = x * PI() / 180
     End Function
 
     Public Function abc(ByVal x As Double) As Double

@@ -15,9 +15,7 @@ Module Module1
 
     'alpha为方向角，当已知坐标点Ａ(X1,Y1)和坐标点Ｂ(X2,Y2)
     Public Function alpha(ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double) As Double
-        Dim a3 As Double, dPi As Double, x3 As Double, y3 As Double
-
-        dPi = 4 * Math.Atan(1)     '计算圆周率
+        Dim a3 As Double, x3 As Double, y3 As Double
 
         x3 = X2 - X1
         y3 = Y2 - Y1
@@ -33,7 +31,7 @@ Module Module1
                 alpha = 270
             End If
         Else
-            a3 = Math.Abs(Math.Atan(y3 / x3) * 180 / dPi)     '计算象限角 (degrees)
+            a3 = Math.Abs(Math.Atan(y3 / x3) * 180 / PI())     '计算象限角 (degrees)
         End If
 
         If y3 > 0 And x3 > 0 Then : alpha = a3             '第一象限
@@ -220,9 +218,7 @@ Module Module1
 
     '弧度转化函数
     Function Fhd(ByVal x As Double) As Double
-        Dim dPi As Double
-        dPi = 4 * Math.Atan(1)
-        Fhd = x * dPi / 180
+        Fhd = x * PI() / 180
         Return (Fhd)
     End Function
 
