@@ -103,14 +103,14 @@ Public Class ClassSurvey
     End Function
     '   将秒转成DDMMSS
     Public Function DD_MMSS(ByVal x As Double) As Double
-        ' Here s holds whole minutes and z the leftover seconds. 109815 gives 30.3015.
-        Dim d As Integer, m As Double, s As Double
+        ' 109815 seconds gives 30.3015.
+        Dim d As Integer, rest As Double, m As Double
         d = Int(x / 3600)
-        m = x - d * 3600
-        s = Int(m / 60)
-        Dim z As Double
-        z = m - s * 60
-        DD_MMSS = d + s / 100 + z / 10000
+        rest = x - d * 3600
+        m = Int(rest / 60)
+        Dim s As Double
+        s = rest - m * 60
+        DD_MMSS = d + m / 100 + s / 10000
     End Function
 
     '将角度以String格式输出
@@ -319,7 +319,7 @@ Public Class ClassSurvey
         Dim ang As Double
         Dim du As Integer
         Dim fen As Double
-        Dim miao As Integer
+        Dim fen1 As Integer
         Dim m As Integer
         Dim n As Integer
         Dim remiao As Double '分钟数有小数部分的时候，秒处理
@@ -352,8 +352,8 @@ Public Class ClassSurvey
         End If
         deg = Trim(Str(du))
         fen = (Math.Abs(ang) - Math.Abs(du)) * 60
-        miao = Int(fen)
-        remiao = (fen - miao) * 60
+        fen1 = Int(fen)
+        remiao = (fen - fen1) * 60
 
         m = Int(remiao)
         ' With rs, the tenths digit of the seconds rounds them half to even. Otherwise the seconds
@@ -374,10 +374,10 @@ Public Class ClassSurvey
         If m >= 60 Then
             m = 0
             remiao = remiao - 60
-            miao = miao + 1
+            fen1 = fen1 + 1
         End If
-        If miao >= 60 Then
-            miao = 0
+        If fen1 >= 60 Then
+            fen1 = 0
             du = du + 1
         End If
         deg = Trim(Str(du))	'deg应该是度的意思:DEGREE
@@ -390,10 +390,10 @@ Public Class ClassSurvey
             sec = Trim(Str(m))
         End If
 
-        If miao < 10 Then
-            min = "0" & Trim(Str(miao))	'min是分钟的意思
+        If fen1 < 10 Then
+            min = "0" & Trim(Str(fen1))	'min是分钟的意思
         Else
-            min = Trim(Str(miao))
+            min = Trim(Str(fen1))
         End If
     End Function
 

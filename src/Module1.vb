@@ -81,19 +81,19 @@ Module Module1
 
     '度分秒角到度分格式化函数
     Public Function DD_MMSS(ByVal x As Double) As Double
-        Dim hh As Integer, hours As Double, mm As Double, seconds As Double
-        hh = Int(x / 3600)
-        hours = x - hh * 3600
-        mm = Int(hours / 60)
-        seconds = hours - mm * 60
+        Dim dd As Integer, rest As Double, mm As Double, seconds As Double
+        dd = Int(x / 3600)
+        rest = x - dd * 3600
+        mm = Int(rest / 60)
+        seconds = rest - mm * 60
 
         ' For example, 109845 seconds gives 30, 30 and 45, packed as 30.3045.
-        DD_MMSS = hh + mm / 100 + seconds / 10000
+        DD_MMSS = dd + mm / 100 + seconds / 10000
     End Function
 
     '输出角度，第二参数为秒分位数
     Function angle2(ByVal angle3 As Double, Optional ByVal intFillLen As Integer = 2) As String   '角度，秒的位数
-        Dim ddo As String, d0 As Integer, sec As Double, sec2 As Double, sec3 As Integer
+        Dim ddo As String, d0 As Integer, fen As Double, sec2 As Double, fen1 As Integer
         If angle3 < 0 Then
             ' For a negative angle, only the degrees carry the sign (a "-" put in front when they
             ' are 0). Minutes and seconds come from the absolute value.
@@ -101,21 +101,21 @@ Module Module1
         Else
             d0 = Int(angle3)
         End If
-        sec = (Math.Abs(angle3) - Math.Abs(d0)) * 60
-        sec3 = Int(sec)
-        sec2 = (sec - sec3) * 60
+        fen = (Math.Abs(angle3) - Math.Abs(d0)) * 60
+        fen1 = Int(fen)
+        sec2 = (fen - fen1) * 60
 
         sec2 = Math.Round(sec2, intFillLen)
         ' Seconds that round up to 60 carry into the minutes, and minutes into the degrees.
-        If sec2 >= 60 Then sec2 = sec2 - 60 : sec3 = sec3 + 1
-        If sec3 >= 60 Then sec3 = 0 : d0 = d0 + If(angle3 < 0, -1, 1)
+        If sec2 >= 60 Then sec2 = sec2 - 60 : fen1 = fen1 + 1
+        If fen1 >= 60 Then fen1 = 0 : d0 = d0 + If(angle3 < 0, -1, 1)
         If sec2 < 10 And sec2 >= 1 Then
             ddo = "0" & Trim(Str(sec2)) & Chr(34)
         ElseIf sec2 < 1 Then
             ' Str writes 0 as "0" and 0.5 as ".5".
             ddo = "00" & Trim(Str(sec2)).TrimStart("0"c) & Chr(34)
             ' With no seconds decimals and under one second, the text is "00" with no second mark.
-            If Int(intFillLen) = 0 Then
+            If intFillLen = 0 Then
                 ddo = "00"
             End If
         Else
@@ -123,10 +123,10 @@ Module Module1
         End If
 
 
-        If sec3 < 10 Then
-            angle2 = Trim(Str(d0)) & ChrW(176) & "0" & Trim(Str(sec3)) & ChrW(8217) & ddo
+        If fen1 < 10 Then
+            angle2 = Trim(Str(d0)) & ChrW(176) & "0" & Trim(Str(fen1)) & ChrW(8217) & ddo
         Else
-            angle2 = Trim(Str(d0)) & ChrW(176) & Trim(Str(sec3)) & ChrW(8217) & ddo
+            angle2 = Trim(Str(d0)) & ChrW(176) & Trim(Str(fen1)) & ChrW(8217) & ddo
         End If
         ' Under one degree the degrees are 0, which carries no sign.
         If angle3 < 0 And d0 = 0 Then angle2 = "-" & angle2
